@@ -193,8 +193,7 @@ Public Class OperatorInfoXML
 
 
     Public Sub New(ByVal xmlPath As String)
-        ' Windows paths ignore case, so this finds the OperatorInfo.xml that Main copies.
-        opInfo_XMLPath = xmlPath + "\operatorinfo.xml"
+        opInfo_XMLPath = xmlPath + "\OperatorInfo.xml"
         opInfo_ds = New DataSet
         ' ReadXml has no Try around it, so a missing or unreadable file ends construction here.
         opInfo_ds.ReadXml(opInfo_XMLPath)
