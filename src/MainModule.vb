@@ -7,9 +7,10 @@ Module MainModule
         Dim appName As String = args(0)
         Dim uPath As String
         uPath = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
-        ' Splitting at the user name turns C:\Users\op1\AppData\Local into C:\Users\ and
+        ' Splitting at the profile folder turns C:\Users\op1\AppData\Local into C:\Users\ and
         ' \AppData\Local, so the same tail can be rebuilt under every profile folder.
-        Dim arr() As String = Regex.Split(uPath, Environment.UserName)
+        Dim profilePath As String = System.Environment.GetFolderPath(Environment.SpecialFolder.UserProfile)
+        Dim arr() As String = {profilePath.Substring(0, profilePath.Length - Path.GetFileName(profilePath).Length), uPath.Substring(profilePath.Length)}
         Dim leftPath As String = arr(0)
         Dim rightPath As String = arr(1)
         Dim di As New DirectoryInfo(leftPath)

@@ -35,7 +35,8 @@ Public Class MigrationTests
             Dim current As String = ProfilesTree.Xml("cur_", ProfilesTree.Columns)
             File.WriteAllText(Path.Combine(dir, "OperatorInfo.xml"), current)
 
-            tree.Run("op1")
+            ' The account name need not be the name of its profile folder.
+            tree.Run("op1", "operator")
 
             Assert.Equal(current, File.ReadAllText(Path.Combine(dir, "Old", "OperatorInfo.xml")))
             Dim row As Data.DataRow = ProfilesTree.Row(Path.Combine(dir, "OperatorInfo.xml"))

@@ -23,8 +23,8 @@ Public Class ProfilesTree
             "</Table1></NewDataSet>"
     End Function
 
-    ''' <summary>Runs MigrateOpInfo.exe &lt;profile&gt; as the user of that profile.</summary>
-    Public Sub Run(ByVal profile As String)
+    ''' <summary>Runs MigrateOpInfo.exe &lt;profile&gt; as the user of that profile, by default named after it.</summary>
+    Public Sub Run(ByVal profile As String, Optional ByVal account As String = Nothing)
         Dim local As String = Path.Combine(Root, profile, "AppData", "Local")
         Directory.CreateDirectory(local)
         Dim baseDir As New DirectoryInfo(AppContext.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar))
@@ -32,7 +32,8 @@ Public Class ProfilesTree
             "src", "bin", baseDir.Parent.Name, "net48", "MigrateOpInfo.exe")
         Dim start As New Diagnostics.ProcessStartInfo("mono", {exe, profile})
         start.Environment("MONO_IOMAP") = "all"
-        start.Environment("USER") = profile
+        start.Environment("USER") = If(account, profile)
+        start.Environment("HOME") = Path.Combine(Root, profile)
         start.Environment("XDG_DATA_HOME") = local
         Using p As Diagnostics.Process = Diagnostics.Process.Start(start)
             Assert.True(p.WaitForExit(60000), "MigrateOpInfo.exe did not end")
