@@ -10,9 +10,8 @@ Module MainModule
         ' Splitting at the profile folder turns C:\Users\op1\AppData\Local into C:\Users\ and
         ' \AppData\Local, so the same tail can be rebuilt under every profile folder.
         Dim profilePath As String = System.Environment.GetFolderPath(Environment.SpecialFolder.UserProfile)
-        Dim arr() As String = {profilePath.Substring(0, profilePath.Length - Path.GetFileName(profilePath).Length), uPath.Substring(profilePath.Length)}
-        Dim leftPath As String = arr(0)
-        Dim rightPath As String = arr(1)
+        Dim leftPath As String = profilePath.Substring(0, profilePath.Length - Path.GetFileName(profilePath).Length)
+        Dim rightPath As String = uPath.Substring(profilePath.Length)
         Dim di As New DirectoryInfo(leftPath)
         For Each dinfo As DirectoryInfo In di.GetDirectories
             Dim daPath As String = leftPath + dinfo.Name + rightPath + "\Airlink Express"
