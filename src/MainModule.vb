@@ -4,7 +4,7 @@ Imports System.Text.RegularExpressions
 Module MainModule
     <STAThread()> _
     Sub Main(ByVal args() As String)
-        Dim appName As String = args(0)
+        Dim profileName As String = args(0)
         Dim uPath As String
         uPath = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
         ' Splitting at the profile folder turns C:\Users\op1\AppData\Local into C:\Users\ and
@@ -19,7 +19,7 @@ Module MainModule
             Try
                 ' The profile named in args(0) gets no backup, so its Old\OperatorInfo.xml must
                 ' already exist.
-                If dinfo.Name = appName Then
+                If dinfo.Name = profileName Then
                     ConvertOperatorInfo(daPath)
                 Else
                     If Directory.Exists(daPath) Then
