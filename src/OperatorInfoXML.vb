@@ -1,6 +1,3 @@
-Imports System.Security
-Imports System.Xml.Serialization
-
 ''' <summary>
 ''' Wraps the first row of the first table in OperatorInfo.xml. Construction throws when the file,
 ''' the table or the row is missing.
