@@ -6,9 +6,9 @@ Public Class OperatorInfoXML
     Private opInfo_XMLPath As String
     Private opInfo_ds As DataSet
     ''' <summary>
-    ''' opinfo_dr is the same row that the constructor and Save reach as Tables(0).Rows(0).
+    ''' opInfo_dr is the same row that the constructor and Save reach as Tables(0).Rows(0).
     ''' </summary>
-    Private opinfo_dr As DataRow
+    Private opInfo_dr As DataRow
     Private myCallsign As String = ""
     Private myName As String = ""
     Private myCity As String = ""
@@ -194,54 +194,54 @@ Public Class OperatorInfoXML
         opInfo_ds = New DataSet
         ' ReadXml has no Try around it, so a missing or unreadable file ends construction here.
         opInfo_ds.ReadXml(opInfo_XMLPath)
-        opinfo_dr = opInfo_ds.Tables(0).Rows(0)
+        opInfo_dr = opInfo_ds.Tables(0).Rows(0)
         ' Each column gets its own Try, so an absent column falls back to a default and the
         ' remaining columns still load. A column that is present but holds DBNull yields an empty
         ' string, not the default.
         Try
-            myCallsign = opinfo_dr("callsign").ToString
+            myCallsign = opInfo_dr("callsign").ToString
         Catch ex As Exception
             myCallsign = "MY0CAL"
         End Try
 
         Try
-            myName = opinfo_dr("name").ToString
+            myName = opInfo_dr("name").ToString
         Catch ex As Exception
             myName = "MyName"
         End Try
 
         Try
-            myCity = opinfo_dr("city").ToString
+            myCity = opInfo_dr("city").ToString
         Catch ex As Exception
             myCity = "MyCity"
         End Try
 
         Try
-            myState = opinfo_dr("state").ToString
+            myState = opInfo_dr("state").ToString
         Catch ex As Exception
             myState = "MyState"
         End Try
 
         Try
-            myCounty = opinfo_dr("county").ToString
+            myCounty = opInfo_dr("county").ToString
         Catch ex As Exception
             myCounty = "MyCounty"
         End Try
 
         Try
-            myGrid = opinfo_dr("grid").ToString
+            myGrid = opInfo_dr("grid").ToString
         Catch ex As Exception
             myGrid = "MyGrid"
         End Try
 
         Try
-            myEmail = opinfo_dr("email").ToString
+            myEmail = opInfo_dr("email").ToString
         Catch ex As Exception
             myEmail = "MyEmail"
         End Try
 
         Try
-            myWebsite = opinfo_dr("web").ToString
+            myWebsite = opInfo_dr("web").ToString
         Catch ex As Exception
             myWebsite = "MyWebSite"
         End Try
